@@ -618,4 +618,50 @@ line1:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Records the chain count(0 .. counter1 - 1) as one isotope series of charge V1 from index p
+    ''' on, marked MARK in group, and takes its peaks out of Apeakx and Apeaky for the rest of the
+    ''' charge pass. A peak pilecharge flagged "*" is marked "B"; the others get the colour of
+    ''' ERRcolor.
+    ''' </summary>
+    Private Sub Aselection(ByVal counter1 As Integer, ByVal V1 As Integer, ByVal MARK As String, ByVal group As Integer)
+        Dim t As Integer
+        Dim first As Integer = p
+        For t = 0 To counter1 - 1
+            Aredx(p) = Apeakx(count(t))
+            Aredy(p) = Apeaky(count(t))
+            daAredx(p) = Aredx(p)
+            daAredy(p) = Aredy(p)
+            If bigCHARGE(t) = "*" Then
+                AMARK(p) = "B" & MARK
+            Else
+                AMARK(p) = ERRcolor(Aredy(p) / Aredy(first), Aredx(first) * V1, t) & MARK
+            End If
+            daAMARK(p) = AMARK(p)
+            Agroup(p) = group
+            Apeakx(count(t)) = 0
+            Apeaky(count(t)) = 0
+            p = p + 1
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The colour letter drawgraphic draws for the k-th peak of a series of mass MZ, from the
+    ''' error in % of its height relative to the first peak against CHNOS(MZ, k): "R" up to
+    ''' ERRred, "A" (blue) up to ERRblue, "V" up to ERRviolet, else "O".
+    ''' </summary>
+    Private Function ERRcolor(ByVal relative As Double, ByVal MZ As Single, ByVal k As Integer) As String
+        Dim expected As Single = CHNOS(MZ, k)
+        Dim ERRpercent As Single = Math.Abs(relative - expected) / expected * 100
+        If ERRpercent <= ERRred Then
+            ERRcolor = "R"
+        ElseIf ERRpercent <= ERRblue Then
+            ERRcolor = "A"
+        ElseIf ERRpercent <= ERRviolet Then
+            ERRcolor = "V"
+        Else
+            ERRcolor = "O"
+        End If
+    End Function
+
 End Class

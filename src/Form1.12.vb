@@ -618,4 +618,28 @@ TheEnd:
         Form2.Show()
 
     End Sub
+
+    ''' <summary>
+    ''' Records the chain count(0 .. N - 1) of peakAcgDECON1x as one isotope series from index p
+    ''' on, marked info and coloured by ERRcolor. Its first member also goes to Amonox, Amonoy,
+    ''' AmonoMARK and AmonoCounter for the pair search. The peaks are taken out of
+    ''' peakAcgDECON1x for the rest of the pass.
+    ''' </summary>
+    Private Sub AselectionDECON(ByVal N As Integer, ByVal V1 As Integer, ByVal info As String, ByVal group As Integer)
+        Dim t As Integer
+        Dim first As Integer = p
+        For t = 0 To N - 1
+            AredxDECON1x(p) = peakAcgDECON1x(count(t))
+            AredyDECON1y(p) = peakAcgDECON1y(count(t))
+            AMARKDECON1(p) = ERRcolor(AredyDECON1y(p) / AredyDECON1y(first), AredxDECON1x(first), t) & info
+            If t = 0 Then
+                Amonox(p) = AredxDECON1x(p)
+                Amonoy(p) = AredyDECON1y(p)
+                AmonoMARK(p) = AcgMARK(count(t))
+                AmonoCounter(p) = N - 1
+            End If
+            peakAcgDECON1x(count(t)) = 0
+            p = p + 1
+        Next
+    End Sub
 End Class
