@@ -557,8 +557,8 @@ NextPeak:
                                         ' Example: 1500 / 1000 = 1.5. A zero sttart2 gives
                                         ' Infinity or NaN.
                                         ratio(hi - 1) = System.Math.Round(sttart1 / sttart2, 2)
-                                        ratio(NNpeakcounter) = System.Math.Round(sttart1 / sttart2, 2)
-                                        Cratio(NNpeakcounter) = System.Math.Round(sttart1 / sttart2, 2)
+                                        ratio(NNpeakcounter + 1) = System.Math.Round(sttart1 / sttart2, 2)
+                                        Cratio(NNpeakcounter + 1) = System.Math.Round(sttart1 / sttart2, 2)
 
                                         ' Skips one row, so no m/z or intensity is written to the
                                         ' row after each pair.
