@@ -597,8 +597,8 @@ Partial Public Class Form1
                     If Path.GetExtension(.FileName) = ".csv" Or Path.GetExtension(.FileName) = ".CSV" Or Path.GetExtension(.FileName) = ".txt" Or Path.GetExtension(.FileName) = ".TXT" Or Path.GetExtension(.FileName) = ".jpf" Or Path.GetExtension(.FileName) = ".JPF" Then
                         myFile = .FileName
 
-                        ' folderpath keeps everything up to and including the last backslash.
-                        msgc = myFile.LastIndexOf("\")
+                        ' folderpath keeps everything up to and including the last directory separator.
+                        msgc = myFile.LastIndexOf(Path.DirectorySeparatorChar)
                         If msgc <> -1 Then
                             folderpath = Mid(.FileName, 1, msgc + 1)
 
