@@ -28,18 +28,18 @@ Partial Public Class Form1
 
         If ToolStripComboBox1.Text = "ASC" Or ToolStripComboBox1.Text = "HP" Then
 
-            ReDim fileCh1(1000000)
-            ReDim fileCh2(1000000)
-            ReDim CfileCh1(1000000)
-            ReDim CfileCh2(1000000)
-
             temptime = Val(ToolStripTextBox1.Text)
 
-            ' HP files carry no pitch, so the textbox value is required.
+            ' HP files carry no pitch, so the textbox value is required. The data shown stays.
             If ToolStripComboBox1.Text = "HP" And temptime = 0 Then
                 MsgBox("パラメータSAMPLEPITCHの値を入力していない！", MsgBoxStyle.Exclamation, "警告")
                 Exit Sub
             End If
+
+            ReDim fileCh1(1000000)
+            ReDim fileCh2(1000000)
+            ReDim CfileCh1(1000000)
+            ReDim CfileCh2(1000000)
 
             multDisplay = False
             display = False
@@ -210,6 +210,7 @@ Partial Public Class Form1
 
                     ch1 = True
                     ch2 = True
+                    tempRow = 0
 
                     ' HP lines hold exactly two fields: channel 1, a comma, then channel 2.
                     Do Until EOF(listNo + 1)
@@ -403,7 +404,7 @@ Partial Public Class Form1
                     Else
                         Y(ii) = fileCh2(ABI)
                         YH(ii) = fileCh2(ABI)
-                        YR(ii) = fileCh1(ABI)
+                        YR(ii) = fileCh2(ABI)
                         ii = ii + 1
                     End If
                 Next
