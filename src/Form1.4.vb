@@ -336,6 +336,7 @@ Partial Public Class Form1
                             ' are absolute sample indices into YH that the undo branch can replay.
                             ' Index = minutes * 60 / time, e.g. 2.5 min with time 0.5 gives sample
                             ' 300.
+                            KK = KKcounter + 1
                             Kposition1(KK) = ((posX1 * Xmax) / (Me.Size.Width - 60) + XX) * 60 / time
                             Kposition2(KK) = ((posX2 * Xmax) / (Me.Size.Width - 60) + XX) * 60 / time
 
@@ -471,8 +472,8 @@ Partial Public Class Form1
                             Xmax = Xrange
 
                             Ypp = YRpp
-                            ' Stores a snapshot of this view at slot KK for undo. KK is only ever
-                            ' incremented here, while undo steps KKcounter back alone.
+                            ' Stores a snapshot of this view for undo at slot KK, the one above the view
+                            ' it was zoomed from, so a zoom after a step back replaces the stale slot.
                             Krow(KK) = row
                             KXmax(KK) = Xmax
                             KYpp(KK) = Ypp
