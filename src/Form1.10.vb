@@ -14,6 +14,7 @@ Partial Public Class Form1
         Dim A As Integer
         If ToolStripComboBox1.Text = "ASC" Or ToolStripComboBox1.Text = "HP" Then
             With PictureBox1
+                If .Image IsNot Nothing Then .Image.Dispose()
                 .Image = New Bitmap(.Width, .Height)
                 G = Graphics.FromImage(.Image)
             End With
@@ -123,6 +124,9 @@ Partial Public Class Form1
                 G.DrawLine(Pn, x1, y1, x2, y2)
             Next
             G.Dispose()
+            Pn.Dispose()
+            Bluebr.Dispose()
+            drawFont.Dispose()
             ' YR is reset to YH and must be at least YH.Length, or Array.Copy throws.
             Array.Copy(YH, YR, YH.Length)
             XX = 0
@@ -205,6 +209,7 @@ Partial Public Class Form1
     Private Sub CaptureScreen()
         Dim myGraphics As Graphics = Me.CreateGraphics()
         Dim s As Size = Me.Size
+        If memoryImage IsNot Nothing Then memoryImage.Dispose()
         memoryImage = New Bitmap(s.Width, s.Height, myGraphics)
         Dim memoryGraphics As Graphics = Graphics.FromImage(memoryImage)
         Dim dc1 As IntPtr = myGraphics.GetHdc()
@@ -214,6 +219,8 @@ Partial Public Class Form1
         BitBlt(dc2, 0, 0, ClientRectangle.Width, ClientRectangle.Height, dc1, 0, 0, 13369376)
         myGraphics.ReleaseHdc(dc1)
         memoryGraphics.ReleaseHdc(dc2)
+        myGraphics.Dispose()
+        memoryGraphics.Dispose()
     End Sub
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage

@@ -109,6 +109,7 @@ Partial Public Class Form1
                 'PictureBox1をPictureBoxに使用する
                 With PictureBox1
                     '画像を格納するBitmapの作成
+                    If .Image IsNot Nothing Then .Image.Dispose()
                     .Image = New Bitmap(.Width, .Height)
 
                     'ImageオブジェクトのGraphicsオブジェクトを作成する
@@ -213,6 +214,9 @@ Partial Public Class Form1
                     Next
                 Next
                 myGraphics.Dispose()
+                myPen.Dispose()
+                MybrushW.Dispose()
+                OpenFont.Dispose()
 
             Else
                 If ToolStripComboBox2.Text = "CH1" Then
@@ -280,6 +284,7 @@ Partial Public Class Form1
                 'PictureBox1をPictureBoxに使用する
                 With PictureBox1
                     '画像を格納するBitmapの作成
+                    If .Image IsNot Nothing Then .Image.Dispose()
                     .Image = New Bitmap(.Width, .Height)
 
                     'ImageオブジェクトのGraphicsオブジェクトを作成する
@@ -343,6 +348,9 @@ Partial Public Class Form1
                     myGraphics.DrawLine(myPen, px1, py1, px2, py2)
                 Next
                 myGraphics.Dispose()
+                myPen.Dispose()
+                MybrushW.Dispose()
+                OpenFont.Dispose()
 
                 For i = row To UBound(Y)
                     Y(i) = 0

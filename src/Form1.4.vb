@@ -27,6 +27,7 @@ Partial Public Class Form1
                 If ToolStripButton2.Checked = True Then
                     If KKcounter <> 0 Then
                         With PictureBox1
+                            If .Image IsNot Nothing Then .Image.Dispose()
                             .Image = New Bitmap(.Width, .Height)
                             Dim myGraphics As Graphics = Graphics.FromImage(.Image)
                             Dim myPen As New Pen(System.Drawing.Color.Blue, 1)
@@ -169,6 +170,9 @@ Partial Public Class Form1
                             Next
 
                             myGraphics.Dispose()
+                            myPen.Dispose()
+                            myBrush.Dispose()
+                            myfont.Dispose()
 
                         End With
                     Else
@@ -179,6 +183,7 @@ Partial Public Class Form1
                     ' With no entry there is nothing to remove.
                     If Nbaseline <> 0 Then
                         With PictureBox1
+                            If .Image IsNot Nothing Then .Image.Dispose()
                             .Image = New Bitmap(.Width, .Height)
                             Dim myGraphics As Graphics = Graphics.FromImage(.Image)
                             Dim myPen As New Pen(System.Drawing.Color.Blue, 1)
@@ -297,6 +302,10 @@ Partial Public Class Form1
                                     myBrush.Color = Color.Red
                                 End If
                             Next
+                            myGraphics.Dispose()
+                            myPen.Dispose()
+                            myBrush.Dispose()
+                            myfont.Dispose()
 
                         End With
                     Else
@@ -319,6 +328,7 @@ Partial Public Class Form1
 
                         With PictureBox1
 
+                            If .Image IsNot Nothing Then .Image.Dispose()
                             .Image = New Bitmap(.Width, .Height)
                             Dim myGraphics As Graphics = Graphics.FromImage(.Image)
                             Dim myPen As New Pen(System.Drawing.Color.Blue, 1)
@@ -457,6 +467,9 @@ Partial Public Class Form1
                             Next
 
                             myGraphics.Dispose()
+                            myPen.Dispose()
+                            myBrush.Dispose()
+                            myfont.Dispose()
 
                             ' Leaves Y holding exactly Rrow samples followed by zeros.
                             For i = 0 To UBound(Y)
@@ -492,6 +505,7 @@ Partial Public Class Form1
 
                     With PictureBox1
 
+                        If .Image IsNot Nothing Then .Image.Dispose()
                         .Image = New Bitmap(.Width, .Height)
                         Dim myGraphics As Graphics = Graphics.FromImage(.Image)
                         Dim myPen As New Pen(System.Drawing.Color.Blue, 1)
@@ -768,6 +782,9 @@ Partial Public Class Form1
                         Next
 
                         myGraphics.Dispose()
+                        myPen.Dispose()
+                        myBrush.Dispose()
+                        myfont.Dispose()
 
                     End With
                 End If

@@ -7,6 +7,7 @@ Partial Public Class Form1
             posY22 = PictureBox1.Height * 0.8 - e.Y
             If baseline = True Then
                 With PictureBox1
+                    If .Image IsNot Nothing Then .Image.Dispose()
                     .Image = New Bitmap(.Width, .Height)
                     Dim g As Graphics = Graphics.FromImage(.Image)
                     Dim Pen1 As New Pen(Color.Blue, 1)
@@ -102,6 +103,9 @@ Partial Public Class Form1
                         End If
                     Next
                     g.Dispose()
+                    Pen1.Dispose()
+                    jb.Dispose()
+                    f1.Dispose()
                     End With
             End If
         End If

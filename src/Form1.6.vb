@@ -30,7 +30,9 @@ Partial Public Class Form1
         '为线图新建一个“画布”
         With PictureBox1
             ' A new bitmap the size of the box is made on every call, so nothing from an earlier
-            ' drawing survives. A resize of the box takes effect on the next call.
+            ' drawing survives; the earlier one is released. A resize of the box takes effect on
+            ' the next call.
+            If .Image IsNot Nothing Then .Image.Dispose()
             .Image = New Bitmap(.Width, .Height)
             画谱方式_Chromatogram = Graphics.FromImage(.Image)
         End With
@@ -1155,6 +1157,10 @@ Partial Public Class Form1
             Next
         End If
 
+        画谱方式_Chromatogram.Dispose()
+        drawpen.Dispose()
+        drawbrush.Dispose()
+        drawfont.Dispose()
         ' Restores the cursor that was set to the hourglass at the start.
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

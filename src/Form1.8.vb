@@ -310,6 +310,7 @@ Partial Public Class Form1
             ' display the time axis
 
             Dim myPic2 As PictureBox = PictureBox1
+            If myPic2.Image IsNot Nothing Then myPic2.Image.Dispose()
             myPic2.Image = New Bitmap(myPic2.Width, myPic2.Height)
             Dim myG2 As Graphics = Graphics.FromImage(myPic2.Image)
 
@@ -429,6 +430,9 @@ Partial Public Class Form1
             Next
 
             myG2.Dispose()
+            myPen2.Dispose()
+            myBrush2.Dispose()
+            myFont2.Dispose()
 
             display = True
             Me.Cursor = Cursors.Default
