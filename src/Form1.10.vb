@@ -149,9 +149,9 @@ Partial Public Class Form1
             ReDim Ssize(0 To 2000000)
 
 
-            ' The box holds a percentage: 5 gives 0.05*fitYYmax. Non-numeric text throws
-            ' InvalidCastException.
-            Threshold = ToolStripTextBox2.Text / 100 * fitYYmax
+            ' The box holds a percentage: 5 gives 0.05*fitYYmax. Val reads non-numeric text as
+            ' 0.
+            Threshold = Val(ToolStripTextBox2.Text) / 100 * fitYYmax
 
             XXmin = XXminreset
             XXmax = XXmaxreset

@@ -403,7 +403,7 @@ Partial Public Class Form1
 
             '指定したスレッショルド
             '20141125
-            Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+            Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
             For k = 0 To UBound(Apeakx)
                 If Apeakx(k) <> 0 Then
                     meseki(k)

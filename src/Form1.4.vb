@@ -846,9 +846,9 @@ Partial Public Class Form1
                     Next
 
                     ' Threshold is the percentage typed in ToolStripTextBox2 applied to the
-                    ' visible maximum, e.g. 5 with AYYmax 2000 gives 100. The text is converted
-                    ' implicitly, so a non-numeric entry raises InvalidCastException.
-                    Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+                    ' visible maximum, e.g. 5 with AYYmax 2000 gives 100. Val reads empty or
+                    ' non-numeric text as 0.
+                    Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
 
                     drawgraphic(Nspotstart0, Nspotend0, XXmin, XXmax, YYmin, YYmax)
 
@@ -899,7 +899,7 @@ Partial Public Class Form1
 
                         Next
 
-                        Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+                        Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
 
                         ' The zoom is rejected when no nonzero point lies in range, so view and
                         ' stack stay as they were. Threshold above has already been updated.

@@ -77,13 +77,12 @@ Partial Public Class Form1
 
         ' From here on, heights are fractions of AYYmax, so the Y axis runs from YYmin up to 1
         ' whatever YYmax was passed in. The Threshold line after this reads ToolStripTextBox2 as a
-        ' percent of AYYmax: "10" with AYYmax 5000 gives 500. Under Option Strict Off the text is
-        ' converted to a number implicitly, so empty or non-numeric text throws
-        ' InvalidCastException before anything past the axes is drawn.
+        ' percent of AYYmax: "10" with AYYmax 5000 gives 500. Val reads empty or non-numeric text
+        ' as 0.
         YYmax = 1
 
         '新增加阈值设定 This section has been added to set threshold value for peak identification
-        Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+        Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
         drawpen.Color = Color.PowderBlue
         ' Threshold / AYYmax is just the percent over 100. With "10", YYmin 0 and a box 500 px
         ' high, the line lands at (0.1 - 0) / (1 - 0) * 400 = 40 px above the X axis. It is drawn

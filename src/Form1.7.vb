@@ -158,9 +158,9 @@ Partial Public Class Form1
             ReDim SpositionY(2000000)
             ReDim Ssize(2000000)
 
-            ' The box holds a percent of AYYmax, so 5 with AYYmax 2000 gives 100. Non-numeric text
-            ' throws on conversion.
-            Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+            ' The box holds a percent of AYYmax, so 5 with AYYmax 2000 gives 100. Val reads
+            ' non-numeric text as 0.
+            Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
 
             Dim k As Integer
             For k = 0 To UBound(Apeakx)

@@ -794,7 +794,7 @@ dokomademonaize:
 
             ' Threshold is the textbox percentage of the highest intensity; for example, 5 with a
             ' maximum of 20,000 gives 1,000. It is not applied in the peak picking below.
-            Threshold = CDbl(ToolStripTextBox2.Text) / 100 * AYYmax
+            Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
 
             ' Only an upper-case ".TXT" is stripped, and both removed parts are replaced with a
             ' space.

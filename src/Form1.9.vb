@@ -129,7 +129,7 @@ Partial Public Class Form1
             ERRblue = ToolStripTextBox7.Text
             ' The box holds a percentage of AYYmax: 5 with AYYmax 20000 gives 1000.
             ' ToolStripButton13 filters with this value.
-            Threshold = ToolStripTextBox2.Text / 100 * AYYmax
+            Threshold = Val(ToolStripTextBox2.Text) / 100 * AYYmax
 
             ' A zero x marks a removed peak, so meseki only sees peaks still in the list.
             For k = 0 To UBound(Apeakx)
