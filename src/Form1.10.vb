@@ -80,11 +80,11 @@ Partial Public Class Form1
                 If A Mod 5 = 0 Then
                     G.DrawLine(Pn, 0, -10 * A, 7, -10 * A)
                     ' Ten pixels per tick and a label every fifth tick, so A=50 (500 px) reads
-                    ' HYpp, matching the *500 scaling of the trace.
+                    ' HYpp, matching the *500 scaling of the trace, and -HYpp below the axis.
                     G.DrawString(Math.Round(A * HYpp / 50, 3), drawFont, Bluebr, -30, -10 * A - 6)
 
                     G.DrawLine(Pn, 0, 10 * A, 7, 10 * A)
-                    G.DrawString(Math.Round(A * HYpp / 50, 3), drawFont, Bluebr, -30, 10 * A - 6)
+                    G.DrawString(Math.Round(-A * HYpp / 50, 3), drawFont, Bluebr, -30, 10 * A - 6)
 
                 Else
                     G.DrawLine(Pn, 0, 10 * A, 4, 10 * A)

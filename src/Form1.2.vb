@@ -134,13 +134,14 @@ Partial Public Class Form1
                 myGraphics.DrawLine(myPen, 0, PictureBox1.Height, 0, -PictureBox1.Height)
 
                 ' The y axis has 50 ticks 10 px apart, which is 500 px for Ypp. Every fifth tick
-                ' is labelled i*Ypp/50; for example, with Ypp = 2.0 the tick at 250 px reads 1.
+                ' is labelled i*Ypp/50; for example, with Ypp = 2.0 the tick at 250 px reads 1,
+                ' and the one 250 px below the axis -1.
                 For i = 0 To 50
                     If i Mod 5 = 0 Then
                         myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                         myGraphics.DrawString(CStr(Math.Round(i * Ypp / 50, 3)), OpenFont, MybrushW, -30, -10 * i - 6)
                         myGraphics.DrawLine(myPen, 0, 10 * i, 7, 10 * i)
-                        myGraphics.DrawString(CStr(Math.Round(i * Ypp / 50, 3)), OpenFont, MybrushW, -30, 10 * i - 6)
+                        myGraphics.DrawString(CStr(Math.Round(-i * Ypp / 50, 3)), OpenFont, MybrushW, -30, 10 * i - 6)
                     Else
                         myGraphics.DrawLine(myPen, 0, 10 * i, 4, 10 * i)
                         myGraphics.DrawLine(myPen, 0, -10 * i, 4, -10 * i)
@@ -237,9 +238,10 @@ Partial Public Class Form1
                             xxx = Y11(i)
                         End If
                     Next
-                    ' The channel maximum becomes the y scale. HYpp and MYpp keep copies of it,
-                    ' and Ypp is restored from HYpp further down.
-                    Ypp = yyy     'yはYの最大値を示す。
+                    ' The channel's largest magnitude becomes the y scale, 1 for a channel of zeros.
+                    ' HYpp and MYpp keep copies of it, and Ypp is restored from HYpp further down.
+                    If yyy = 0 And xxx = 0 Then yyy = 1
+                    Ypp = Math.Max(Math.Abs(yyy), Math.Abs(xxx))     'yはYの最大値を示す。
                     HYpp = Ypp
                     MYpp = Ypp
                     For i = 0 To Hrow - 1
@@ -271,7 +273,8 @@ Partial Public Class Form1
                             xxx = Y22(i)
                         End If
                     Next
-                    Ypp = yyy     'yはYの最大値を示す。
+                    If yyy = 0 And xxx = 0 Then yyy = 1
+                    Ypp = Math.Max(Math.Abs(yyy), Math.Abs(xxx))     'yはYの最大値を示す。
                     HYpp = Ypp
                     MYpp = Ypp
                     For i = 0 To Hrow - 1
@@ -307,7 +310,7 @@ Partial Public Class Form1
                         myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                         myGraphics.DrawString(CStr(Math.Round(i * Ypp / 50, 3)), OpenFont, MybrushW, -30, -10 * i - 6)
                         myGraphics.DrawLine(myPen, 0, 10 * i, 7, 10 * i)
-                        myGraphics.DrawString(CStr(Math.Round(i * Ypp / 50, 3)), OpenFont, MybrushW, -30, 10 * i - 6)
+                        myGraphics.DrawString(CStr(Math.Round(-i * Ypp / 50, 3)), OpenFont, MybrushW, -30, 10 * i - 6)
                     Else
                         myGraphics.DrawLine(myPen, 0, 10 * i, 4, 10 * i)
                         myGraphics.DrawLine(myPen, 0, -10 * i, 4, -10 * i)

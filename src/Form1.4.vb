@@ -69,7 +69,7 @@ Partial Public Class Form1
                             myGraphics.DrawLine(myPen, 0, -1 * PictureBox1.Height, 0, PictureBox1.Height)
                             ' Flipped back before drawing text so strings are not mirrored. Ticks
                             ' at -10 * i therefore appear above the axis and those at +10 * i
-                            ' below it.
+                            ' below it, labelled as negative values.
                             myGraphics.ScaleTransform(1, -1)
 
                             'X軸目盛
@@ -94,7 +94,7 @@ Partial Public Class Form1
                                     myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                                     myGraphics.DrawString(Math.Round(i * YRpp / 50, 3), myfont, myBrush, -30, -10 * i - 6)
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 7, +10 * i)
-                                    myGraphics.DrawString(Math.Round(i * YRpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
+                                    myGraphics.DrawString(Math.Round(-i * YRpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
 
                                 Else
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 4, +10 * i)
@@ -244,7 +244,7 @@ Partial Public Class Form1
                                     myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                                     myGraphics.DrawString(Math.Round(i * MYpp / 50, 3), myfont, myBrush, -30, -10 * i - 6)
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 7, +10 * i)
-                                    myGraphics.DrawString(Math.Round(i * MYpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
+                                    myGraphics.DrawString(Math.Round(-i * MYpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
 
                                 Else
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 4, +10 * i)
@@ -366,14 +366,16 @@ Partial Public Class Form1
                             MXmax = Xrange
                             Mrow = Rrow
 
-                            ymax = YR(0)
+                            ymax = Math.Abs(YR(0))
                             For i = 0 To Rrow - 1
-                                If YR(i) > ymax Then
-                                    ymax = YR(i)
+                                If Math.Abs(YR(i)) > ymax Then
+                                    ymax = Math.Abs(YR(i))
                                 End If
                             Next
-                            ' The selection maximum becomes full scale. It plots at 500 px, the
-                            ' top Y tick (50 ticks of 10 px labelled i * YRpp / 50).
+                            If ymax = 0 Then ymax = 1
+                            ' The largest magnitude in the selection becomes full scale (1 for a
+                            ' flat zero selection). It plots at 500 px, the top Y tick (50 ticks
+                            ' of 10 px labelled i * YRpp / 50).
                             YRpp = ymax
                             MYpp = YRpp
 
@@ -405,7 +407,7 @@ Partial Public Class Form1
                                     myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                                     myGraphics.DrawString(Math.Round(i * YRpp / 50, 3), myfont, myBrush, -30, -10 * i - 6)
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 7, +10 * i)
-                                    myGraphics.DrawString(Math.Round(i * YRpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
+                                    myGraphics.DrawString(Math.Round(-i * YRpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
 
                                 Else
                                     myGraphics.DrawLine(myPen, 0, +10 * i, 4, +10 * i)
@@ -539,7 +541,7 @@ Partial Public Class Form1
                                 myGraphics.DrawLine(myPen, 0, -10 * i, 7, -10 * i)
                                 myGraphics.DrawString(Math.Round(i * MYpp / 50, 3), myfont, myBrush, -30, -10 * i - 6)
                                 myGraphics.DrawLine(myPen, 0, +10 * i, 7, +10 * i)
-                                myGraphics.DrawString(Math.Round(i * MYpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
+                                myGraphics.DrawString(Math.Round(-i * MYpp / 50, 3), myfont, myBrush, -30, +10 * i - 6)
 
                             Else
                                 myGraphics.DrawLine(myPen, 0, +10 * i, 4, +10 * i)

@@ -39,10 +39,11 @@ Partial Public Class Form1
                         If kk Mod 5 = 0 Then
                             g.DrawLine(Pen1, 0, -10 * kk, 7, -10 * kk)
                             ' Ticks are 10 px apart up to 500 px, so 500 px stands for MYpp, and
-                            ' kk = 25 is labelled MYpp/2. Both signs are drawn.
+                            ' kk = 25 is labelled MYpp/2. Both signs are drawn, the negative
+                            ' values below the axis.
                             g.DrawString(Math.Round(kk * MYpp / 50, 3), f1, jb, -30, -10 * kk - 6)
                             g.DrawLine(Pen1, 0, 10 * kk, 7, 10 * kk)
-                            g.DrawString(Math.Round(kk * MYpp / 50, 3), f1, jb, -30, 10 * kk - 6)
+                            g.DrawString(Math.Round(-kk * MYpp / 50, 3), f1, jb, -30, 10 * kk - 6)
                         Else
                             g.DrawLine(Pen1, 0, 10 * kk, 4, 10 * kk)
                             g.DrawLine(Pen1, 0, -10 * kk, 4, -10 * kk)

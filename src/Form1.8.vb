@@ -267,9 +267,10 @@ Partial Public Class Form1
                 minYH = Math.Abs(CfileCh1(0))
                 maxYH = Math.Abs(CfileCh1(longH))
 
-                ' Full scale Ypp is the absolute value of the largest sample of the selected
-                ' channel.
-                Ypp = maxYH
+                ' Full scale Ypp is the larger magnitude of the lowest and the largest sample of
+                ' the selected channel, 1 for a channel of zeros.
+                If minYH = 0 And maxYH = 0 Then maxYH = 1
+                Ypp = Math.Max(minYH, maxYH)
 
                 HYpp = Ypp
                 MYpp = Ypp
@@ -277,7 +278,8 @@ Partial Public Class Form1
                 minYH = Math.Abs(CfileCh2(0))
                 maxYH = Math.Abs(CfileCh2(longH))
 
-                Ypp = maxYH
+                If minYH = 0 And maxYH = 0 Then maxYH = 1
+                Ypp = Math.Max(minYH, maxYH)
 
                 HYpp = Ypp
                 MYpp = Ypp
@@ -332,15 +334,15 @@ Partial Public Class Form1
             myG2.DrawLine(myPen2, 0, PictureBox1.Height, 0, -PictureBox1.Height)
 
             ' Ticks are 10 px apart, so 50 ticks make 500 px, with a label on every fifth tick. K
-            ' = 50 carries the label Ypp, matching the 500 px trace scale. Ticks and labels are
-            ' mirrored below the axis.
+            ' = 50 carries the label Ypp, matching the 500 px trace scale. Ticks are mirrored below
+            ' the axis, labelled as negative values.
             For K = 0 To 50
                 If K Mod 5 = 0 Then
                     myG2.DrawLine(myPen2, 0, -10 * K, 7, -10 * K)
                     myG2.DrawString(Math.Round(K * Ypp / 50, 3), myFont2, myBrush2, -30, -10 * K - 6)
 
                     myG2.DrawLine(myPen2, 0, 10 * K, 7, 10 * K)
-                    myG2.DrawString(Math.Round(K * Ypp / 50, 3), myFont2, myBrush2, -30, 10 * K - 6)
+                    myG2.DrawString(Math.Round(-K * Ypp / 50, 3), myFont2, myBrush2, -30, 10 * K - 6)
                 Else
 
                     myG2.DrawLine(myPen2, 0, 10 * K, 4, 10 * K)
