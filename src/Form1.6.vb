@@ -8,7 +8,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
     ''' <summary>
     ''' Draws the whole chromatogram into a fresh bitmap on PictureBox1. It draws the axes with
-    ''' ticks, the threshold line and one vertical bar per data point from Nspotstart0 to Nspotend0.
+    ''' ticks, the threshold line and one vertical bar per point in view from Nspotstart0 to Nspotend0.
     ''' It then draws blue bars for ALLApeakx peaks at or over the threshold and red bars for Apeakx
     ''' peaks. Last come the text labels chosen by ToolStripButton15, 16, 17 and 4. XXmin and XXmax
     ''' bound the retention time window. Of the Y range only YYmin is used, because YYmax is
@@ -48,10 +48,10 @@ Partial Public Class Form1
         画谱方式_Chromatogram.ScaleTransform(1, -1) 'reverse Y Axis
         '------------------------------- 开始画X坐标---------------------------------------
         For tttt = 0 To 50   '50个Scale单位，从X轴零点向正方向每个单位要画一个刻度
-            ' Integer division keeps the tick step a whole number of pixels. A box 630 px wide
-            ' gives 530 \ 50 = 10 px per tick, so all 50 ticks cover 500 px. Every fifth tick gets
-            ' a label; with XXmin 0 and XXmax 20 the labels read 0, 2, 4 and so on up to 20.
-            dBX = (PictureBox1.Size.Width - 100) \ 50 '每个Scale单位的象素宽度。线图宽度为整个X轴宽度刨去两边空白 100个象素 再除以50
+            ' The 50 ticks span the same width as the data. A box 630 px wide gives 530 / 50 =
+            ' 10.6 px per tick. Every fifth tick gets a label; with XXmin 0 and XXmax 20 the
+            ' labels read 0, 2, 4 and so on up to 20.
+            dBX = (PictureBox1.Size.Width - 100) / 50 '每个Scale单位的象素宽度。线图宽度为整个X轴宽度刨去两边空白 100个象素 再除以50
             ' Tick marks and labels go below the axis, because the two flips above cancel and Y
             ' points down here. Labels sit 7 px under the axis line.
             If tttt Mod 5 = 0 Then
@@ -65,8 +65,8 @@ Partial Public Class Form1
         ' 找最大值，即MAXimum Y
         AYYmax = 0
         ' AYYmax is the tallest AAy among points whose AAx is non-zero and inside the X window, so
-        ' the vertical scale follows the visible part only. If no point qualifies, AYYmax stays 0,
-        ' and every height below is divided by it.
+        ' the vertical scale follows the visible part only. If no point qualifies, AYYmax is 1, so
+        ' the heights below, all divided by it, stay 0.
         For tttt = Nspotstart0 To Nspotend0
             If AAx(tttt) <> 0 And AAx(tttt) >= XXmin And AAx(tttt) <= XXmax Then
                 If AAy(tttt) > AYYmax Then
@@ -74,6 +74,7 @@ Partial Public Class Form1
                 End If
             End If
         Next tttt
+        If AYYmax = 0 Then AYYmax = 1
 
         ' From here on, heights are fractions of AYYmax, so the Y axis runs from YYmin up to 1
         ' whatever YYmax was passed in. The Threshold line after this reads ToolStripTextBox2 as a
@@ -92,9 +93,9 @@ Partial Public Class Form1
         drawpen.Color = Color.Black
         '-------------------------------开始画Y轴刻度---------------------------------------
         For tttt = 0 To 25
-            ' The same whole-pixel rule as the X ticks applies: a box 500 px high gives 400 \ 25 =
-            ' 16 px per tick. With YYmin 0 the labels read 0, 0.2, 0.4 and so on up to 1.
-            dBY = (PictureBox1.Size.Height - 100) \ 25
+            ' As for the X ticks, the 25 ticks span the data's height: a box 500 px high gives
+            ' 400 / 25 = 16 px per tick. With YYmin 0 the labels read 0, 0.2, 0.4 and so on up to 1.
+            dBY = (PictureBox1.Size.Height - 100) / 25
             If tttt Mod 5 = 0 Then
                 画谱方式_Chromatogram.DrawLine(drawpen, 0, -tttt * dBY, -4, -tttt * dBY) '画Y轴正半轴
                 画谱方式_Chromatogram.DrawString(Math.Round(tttt * (YYmax - YYmin) / 25 + YYmin, 3), drawfont, drawbrush, -40, -tttt * dBY - 8)
@@ -109,11 +110,10 @@ Partial Public Class Form1
         ' section flips once more and therefore draws all text at -BY.
         drawpen.Color = Color.Black
         For tttt = Nspotstart0 To Nspotend0
+            ' A point outside the window, or one with AAx of 0, gets no bar.
             If AAx(tttt) <> 0 And AAx(tttt) >= XXmin And AAx(tttt) <= XXmax Then
-                ' A point outside the window, or one with AAx of 0, is not skipped. BX becomes 0
-                ' and its bar is drawn on the Y axis at the point's own height.
                 BX = (AAx(tttt) - XXmin) / (XXmax - XXmin) * (PictureBox1.Size.Width - 100)
-            Else : BX = 0
+            Else : Continue For
             End If
 
             If AAy(tttt) <> 0 Then
