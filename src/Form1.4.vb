@@ -679,7 +679,7 @@ Partial Public Class Form1
                                 Else
                                     '二つ目以降のピーク
 
-                                    If Npl - 4 = 0 Or PL(Npl - 4) = 0 Then
+                                    If PL(Npl - 4) = 0 Then
                                         '基線の作成
 
                                         myPen.Color = Color.Green

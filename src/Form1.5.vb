@@ -153,7 +153,7 @@ Partial Public Class Form1
                 Do While YH(k) - (((k * time / 60) * BL(Mbl + 3) - (BL(Mbl) * BL(Mbl + 3)) + (BL(Mbl + 2) * BL(Mbl + 1)) - ((k * time / 60) * BL(Mbl + 1))) / (BL(Mbl + 2) - BL(Mbl))) >= 0 And k <= Math.Floor(TXver2)
                     Area0 = Area0 + YH(k) - (((k * time / 60) * BL(Mbl + 3) - (BL(Mbl) * BL(Mbl + 3)) + (BL(Mbl + 2) * BL(Mbl + 1)) - ((k * time / 60) * BL(Mbl + 1))) / (BL(Mbl + 2) - BL(Mbl)))
                     ' Changing the For variable inside the body is legal in VB. Next k still adds
-                    ' 1 afterwards, so the sample where an inner loop stopped is not tested again.
+                    ' 1 afterwards, which the step back at the end of the body makes up for.
                     k = k + 1
                     If YH(k) >= Area1 Then
                         Area1 = YH(k)
@@ -163,7 +163,8 @@ Partial Public Class Form1
                 ' A run still above the baseline at the right end leaves the loop here without
                 ' being stored.
                 If k > Math.Floor(TXver2) Then Exit For
-                If kk <> 0 Then
+                ' Every run is stored, the one the baseline starts in too.
+                If kk >= 0 Then
                     ' Heights are summed once per sample, so multiplying by the sample interval
                     ' time (seconds) gives the area. Heights 1, 2 and 1 with time 0.5 give 2.
                     Area0 = Area0 * time
@@ -189,6 +190,9 @@ Partial Public Class Form1
                 Area0 = 0
                 TXver = 0
                 Area1 = 0
+                ' Steps back one, so after Next k the first sample above the baseline opens the
+                ' next run.
+                k = k - 1
             Next k
         Else
             'ベースラインより下のピ－クの場合
@@ -274,6 +278,7 @@ Partial Public Class Form1
                     If (PL(Mpl) >= BL((k - 1) * 4)) And (PL(Mpl) <= BL((k - 1) * 4 + 2)) And (PL(Mpl - 4) >= BL((k - 1) * 4)) And (PL(Mpl - 4) <= BL((k - 1) * 4 + 2)) Then
                         If PL(Mpl - 4 + 1) - ((X11 * BL((k - 1) * 4 + 3) - (BL((k - 1) * 4) * BL((k - 1) * 4 + 3)) + (BL((k - 1) * 4 + 2) * BL((k - 1) * 4 + 1)) - (X11 * BL((k - 1) * 4 + 1))) / (BL((k - 1) * 4 + 2) - BL((k - 1) * 4))) >= 0 And PL(Mpl + 1) - ((X21 * BL((k - 1) * 4 + 3) - (BL((k - 1) * 4) * BL((k - 1) * 4 + 3)) + (BL((k - 1) * 4 + 2) * BL((k - 1) * 4 + 1)) - (X21 * BL((k - 1) * 4 + 1))) / (BL((k - 1) * 4 + 2) - BL((k - 1) * 4))) >= 0 Then
                             Tn = True
+                            Area0 = 0
 
                             For ll = Math.Ceiling(TXver1) To Math.Floor(TXver2)
                             If YH(ll) - ((ll * time / 60 * BL((k - 1) * 4 + 3) - (BL((k - 1) * 4) * BL((k - 1) * 4 + 3)) + (BL((k - 1) * 4 + 2) * BL((k - 1) * 4 + 1)) - (ll * time / 60 * BL((k - 1) * 4 + 1))) / (BL((k - 1) * 4 + 2) - BL((k - 1) * 4))) >= 0 Then
@@ -305,14 +310,15 @@ Partial Public Class Form1
 
                 End If
             Next k
-            ' When no baseline lies under both lines, the raw signal is summed against zero and
-            ' the label sits on the time axis.
+            ' When no baseline lies under both lines, the signal is summed against zero, times
+            ' the sample interval, and the label sits on the time axis.
             If Tn = False Then
                 If (PL(Mpl - 4) <> 0) And (PL(Mpl - 4 + 1) <> 0) Then
                 Area0 = 0
                 For k = Math.Ceiling(TXver1) To Math.Floor(TXver2)
                     Area0 = Area0 + YH(k)
                 Next k
+                Area0 = Area0 * time
                 Area(Naera) = Math.Round(Area0, 2)
                 PosAreaX(Naera) = (TXver1 + (TXver2 - TXver1) / 3) * time / 60
                 PosAreaY(Naera) = 0
