@@ -326,6 +326,14 @@ Partial Public Class Form1
                     ' the view unchanged.
                     If posX1 <> posX2 And posY1 <> posY2 Then
 
+                        ' Lets the range be dragged right to left.
+                        If posX2 < posX1 Then
+                            Dim temp As Integer
+                            temp = posX1
+                            posX1 = posX2
+                            posX2 = temp
+                        End If
+
                         With PictureBox1
 
                             If .Image IsNot Nothing Then .Image.Dispose()
@@ -351,8 +359,7 @@ Partial Public Class Form1
                             Kposition2(KK) = ((posX2 * Xmax) / (Me.Size.Width - 60) + XX) * 60 / time
 
                             ' Uses the same expressions as the two lines above, rounded to
-                            ' Integer, so an undo copies exactly these samples. If posX2 lies left
-                            ' of posX1 the body never runs and Rrow stays 0.
+                            ' Integer, so an undo copies exactly these samples.
                             For i = ((posX1 * Xmax) / (Me.Size.Width - 60) + XX) * 60 / time To ((posX2 * Xmax) / (Me.Size.Width - 60) + XX) * 60 / time
                                 YR(Rrow) = YH(i)
                                 Rrow = Rrow + 1
@@ -932,10 +939,10 @@ Partial Public Class Form1
 
                             drawgraphic(Nspotstart0, Nspotend0, XXmin, XXmax, YYmin, YYmax)
 
-                        End If
+                            big = True
+                            small = False
 
-                        big = True
-                        small = False
+                        End If
 
                     End If
 

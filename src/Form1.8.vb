@@ -303,7 +303,7 @@ Partial Public Class Form1
             Krow(KK) = Hrow
             KXmax(KK) = HXmax
             KYpp(KK) = HYpp
-            KXX(KK) = XX
+            KXX(KK) = 0
             Kposition1(KK) = 0
             Kposition2(KK) = Hrow
             KK = KK + 1
