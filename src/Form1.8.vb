@@ -98,6 +98,8 @@ Partial Public Class Form1
             For Each path In OpenFileDialog1.FileNames
 
                 myFile = path
+                ' Closes the number first, in case a failed read left it open.
+                FileClose(listNo + 1)
                 FileOpen(listNo + 1, myFile, OpenMode.Input)
 
                 ' fileStart and fileOver hold the inclusive index range of each file's rows in
@@ -625,8 +627,10 @@ Partial Public Class Form1
 
             Dim AA1 As Integer
             AA1 = 0
+            listNo = 0
             For Each path In OpenFileDialog1.FileNames
                 myFile = path
+                FileClose(listNo + 1)
                 FileOpen(listNo + 1, myFile, OpenMode.Input)
 
                 fileStart(listNo) = AA1
