@@ -311,7 +311,7 @@ Partial Public Class Form1
                     Exit Sub
                 End If
 
-                Clipboard.GetDataObject.GetData(DataFormats.Bitmap).Save(.FileName)
+                Clipboard.GetDataObject.GetData(DataFormats.Bitmap).Save(.FileName, Imaging.ImageFormat.Jpeg)
 
             End If
         End With

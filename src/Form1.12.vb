@@ -74,10 +74,10 @@ Partial Public Class Form1
                         If Mid(AMARK(i), 3) <> Mid(AMARK(ranking), 3) Then
                             Agrouppile(i) = "NG"
                             Agrouppile(ranking) = "NG"
-                            If InStr(CAMARK(i), "Mid(AMARK(AindexN), 3)", CompareMethod.Binary) = 0 Then
+                            If InStr(CAMARK(i), Mid(AMARK(ranking), 3), CompareMethod.Binary) = 0 Then
                                 CAMARK(i) = CAMARK(i) & "(" & Mid(AMARK(ranking), 3) & ")"
                             End If
-                            If InStr(CAMARK(ranking), "Mid(AMARK(Ai), 3)", CompareMethod.Binary) = 0 Then
+                            If InStr(CAMARK(ranking), Mid(AMARK(i), 3), CompareMethod.Binary) = 0 Then
                                 CAMARK(ranking) = CAMARK(ranking) & "(" & Mid(AMARK(i), 3) & ")"
                             End If
                         End If

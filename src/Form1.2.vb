@@ -200,7 +200,7 @@ Partial Public Class Form1
                             j = j + 1
                         End If
                     Next
-                    For SSS = 0 To row - 2
+                    For SSS = 0 To j - 2
                         ' A sample equal to Ypp reaches 500 px, the top labelled tick.
                         py1 = Y(SSS) / Ypp * 500
                         py2 = Y(SSS + 1) / Ypp * 500
