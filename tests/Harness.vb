@@ -95,6 +95,14 @@ Module Harness
         Mouse("Up", button, x2, y2)
     End Sub
 
+    Function IsDisposed(image As Image) As Boolean
+        Try
+            Return image.Width < 0
+        Catch ex As ArgumentException
+            Return True
+        End Try
+    End Function
+
     Function Write(name As String, lines As IEnumerable(Of String)) As String
         File.WriteAllLines(folder & name, lines)
         Return folder & name

@@ -103,6 +103,22 @@ Module Tests
         Check(Field("Ypp") = CSng(F(Channel2(200))) And Field("YR")(400) = CSng(F(Channel2(200))), "channel 2")
     End Sub
 
+    Public Sub DipAndFlatSignals()
+        Mode("HP")
+        window.ToolStripTextBox1.Text = "0.5"
+        Open(Write("dip.csv", Enumerable.Range(0, 1000).Select(Function(i) "0," & F(-Channel1(i * 0.5)))))
+        Check(Field("Ypp") = CSng(F(Channel1(120))), "the dip sets the scale: " & Field("Ypp"))
+        Press(window.ToolStripButton2)
+        Drag(MouseButtons.Left, X(1), Y(-10), X(3), Y(-90))
+        Check(Field("Ypp") = CSng(F(Channel1(120))), "zoomed on the dip: " & Field("Ypp"))
+        Press(window.ToolStripButton2)
+        Pick(window.ToolStripComboBox2, "CH1")
+        Check(Field("Ypp") = 1, "flat channel 1 on a unit scale")
+        Pick(window.ToolStripComboBox2, "CH2")
+        Open(Write("flat.csv", Enumerable.Range(0, 1000).Select(Function(i) "0,0")))
+        Check(Field("Ypp") = 1, "flat channel 2 on a unit scale")
+    End Sub
+
     Public Sub HpWithoutPitch()
         Mode("HP")
         window.ToolStripTextBox1.Text = ""
@@ -149,6 +165,10 @@ Module Tests
         Drag(MouseButtons.Left, X(4.5), Y(90), X(5.5), Y(10))
         Mouse("Up", MouseButtons.Right, 0, 0)
         Check(Math.Abs(Field("XX") - 4) < 0.02 And Field("MYpp") = CSng(F(Channel1(300))), "back to the zoom on the second peak")
+        ' A drag from right to left zooms on the same range.
+        Mouse("Up", MouseButtons.Right, 0, 0)
+        Drag(MouseButtons.Left, X(3), Y(10), X(1), Y(90))
+        Check(Math.Abs(Field("XX") - 1) < 0.02 And Field("Xmax") >= 2 And Field("Ypp") = CSng(F(Channel1(120))), "right to left " & Field("XX") & " " & Field("Xmax"))
         Press(window.ToolStripButton2)
     End Sub
 
@@ -168,6 +188,14 @@ Module Tests
         Mouse("Down", MouseButtons.Right, 0, 0)
         Mouse("Up", MouseButtons.Right, 0, 0)
         Check(Field("Nbaseline") = 0 And Field("Nbl") = 0 And Field("Naera") = 0, "right click removed it")
+        ' A baseline that starts under the first peak: the rest of that peak is its area.
+        Mouse("Down", MouseButtons.Left, X(1.9), Y(1))
+        Dim shown As Image = window.PictureBox1.Image
+        Mouse("Move", MouseButtons.Left, X(2.5), Y(1))
+        Check(Not window.PictureBox1.Image Is shown AndAlso IsDisposed(shown), "the image a move replaces is released")
+        Mouse("Up", MouseButtons.Left, X(2.5), Y(1))
+        Dim first As Integer = Math.Ceiling(Field("BL")(0) * 120)
+        Check(Field("Naera") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(first, 274, 1) - 1) < 0.02, "started above the baseline: " & Field("Naera"))
         Press(window.ToolStripButton8)
     End Sub
 
@@ -186,6 +214,21 @@ Module Tests
         Drag(MouseButtons.Left, X(2.05), Y(50), X(2.05), Y(0))
         Done(warning)
         Check(Field("Npl") = 12 And Field("Naera") = 3, "neither refused line was added")
+        ' Without a baseline the signal itself is summed, times the pitch.
+        Open(AscFile(2))
+        Press(window.ToolStripButton8)
+        Drag(MouseButtons.Left, X(1.5), Y(110), X(1.5), Y(0))
+        Drag(MouseButtons.Left, X(2), Y(110), X(2), Y(0))
+        Dim PL As Single() = Field("PL")
+        Check(Field("Naera") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(Math.Ceiling(PL(0) * 120), Math.Floor(PL(4) * 120), 0) - 1) < 0.01, "no baseline: " & Field("Area")(0))
+        ' Over two baselines each label holds only its own area.
+        Open(AscFile(2))
+        Press(window.ToolStripButton8)
+        Drag(MouseButtons.Left, X(0.5), Y(1), X(9.5), Y(1))
+        Drag(MouseButtons.Left, X(0.5), Y(2), X(9.5), Y(2))
+        Drag(MouseButtons.Left, X(1.5), Y(110), X(1.5), Y(0))
+        Drag(MouseButtons.Left, X(2), Y(110), X(2), Y(0))
+        Check(Field("Naera") = 6 AndAlso Math.Abs(Field("Area")(5) / ExpectedArea(180, 240, 2) - 1) < 0.05, "second baseline: " & Field("Area")(5) & " " & ExpectedArea(180, 240, 2))
         Press(window.ToolStripButton8)
     End Sub
 
@@ -214,10 +257,27 @@ Module Tests
         Check(Math.Abs(XXmin - 595) < 1 And Math.Abs(XXmax - 610) < 1, "zoomed in to " & XXmin & "-" & XXmax)
         Mouse("Up", MouseButtons.Right, 0, 0)
         Check(XXmin = 590 And XXmax = 900, "zoomed back out")
-        window.Width += 100
+        ' An empty threshold box counts as 0 %.
+        window.ToolStripTextBox2.Text = ""
+        Drag(MouseButtons.Left, MX(595), 300, MX(610), 300)
+        Mouse("Up", MouseButtons.Right, 0, 0)
+        Check(XXmin = 590 And XXmax = 900 And Field("Threshold") = 0, "zoomed in and out without a threshold")
+        window.ToolStripTextBox2.Text = "1"
+        ' The last long tick of the m/z axis sits where the data end, whatever the width.
+        Dim widen As Integer = 75 - (window.PictureBox1.Width - 100) Mod 50
+        window.Width += widen
         Application.DoEvents()
-        Check(window.PictureBox1.Image.Width = window.PictureBox1.Width, "redrawn at the new size")
-        window.Width -= 100
+        Dim image As Bitmap = window.PictureBox1.Image
+        Check(image.Width = window.PictureBox1.Width, "redrawn at the new size")
+        Check(image.GetPixel(window.PictureBox1.Width - 60, window.PictureBox1.Height - 37).A <> 0, "tick at the right end")
+        window.Width -= widen
+        ' Points outside the zoomed range leave no bar on the Y axis.
+        Open(SpectrumFile("tall.txt", {New Double() {600, 1000}, New Double() {605, 100}}))
+        Drag(MouseButtons.Left, MX(603), 300, MX(607), 300)
+        Check(CType(window.PictureBox1.Image, Bitmap).GetPixel(39, 5).A = 0, "nothing above the Y axis")
+        ' A spectrum without signal is drawn and calculated on a unit scale.
+        Spectrum("flat.txt", {New Double() {600, 0}})
+        Press(window.ToolStripButton8)
     End Sub
 
     Public Sub ThresholdDeleteRestore()
