@@ -39,8 +39,8 @@ Public Class Form2
         Dim drawfont As New Font("times new roman", 12)
         Dim style As FontStyle
         Dim BX, BX2, BY As Single
-        Dim dBX As Integer = (PictureBox1.Width - 100) \ 50
-        Dim dBY As Integer = (PictureBox1.Height - 100) \ 25
+        Dim dBX As Single = (PictureBox1.Width - 100) / 50
+        Dim dBY As Single = (PictureBox1.Height - 100) / 25
         With PictureBox1
             .Image = New Bitmap(.Width, .Height)
             g = Graphics.FromImage(.Image)
@@ -107,6 +107,9 @@ Public Class Form2
             Next
         End If
         g.Dispose()
+        drawpen.Dispose()
+        drawbrush.Dispose()
+        drawfont.Dispose()
     End Sub
 
 End Class
