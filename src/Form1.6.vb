@@ -17,7 +17,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub drawgraphic(ByVal Nspotstart0 As Integer, ByVal Nspotend0 As Integer, ByVal XXmin As Single, ByVal XXmax As Single, ByVal YYmin As Single, ByVal YYmax As Single)
         Dim BX, BY As Single
-        Dim 画谱方式_Chromatogram As Graphics
+        Dim myGraphics As Graphics
         Dim ghgJ As Integer
         Dim drawbrush As SolidBrush
         Dim drawfont As Font
@@ -34,18 +34,18 @@ Partial Public Class Form1
             ' the next call.
             If .Image IsNot Nothing Then .Image.Dispose()
             .Image = New Bitmap(.Width, .Height)
-            画谱方式_Chromatogram = Graphics.FromImage(.Image)
+            myGraphics = Graphics.FromImage(.Image)
         End With
         drawpen = New Pen(Color.Black, 1) '定义一个宽为1的黑笔
         drawbrush = New SolidBrush(Color.Black) '定义一个黑色的刷子
         drawfont = New Font("times new roman", 12) '定义字体
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor '让光标成“漏斗”形，表示程序正在运行
 
-        画谱方式_Chromatogram.TranslateTransform(40, PictureBox1.Size.Height - 40)  '坐标(0,0)向右移动40个单位，向上移动40个单位，即将原点定在左下角的（40,40）处
-        画谱方式_Chromatogram.ScaleTransform(1, -1) '由于横纵坐标系的刻度间距不同，所以先将Y轴的负方向上向上
-        画谱方式_Chromatogram.DrawLine(drawpen, -40, 0, PictureBox1.Size.Width - 50, 0) 'Draw X Axis
-        画谱方式_Chromatogram.DrawLine(drawpen, 0, 0, 0, PictureBox1.Size.Height - 50) 'Draw Y Axis
-        画谱方式_Chromatogram.ScaleTransform(1, -1) 'reverse Y Axis
+        myGraphics.TranslateTransform(40, PictureBox1.Size.Height - 40)  '坐标(0,0)向右移动40个单位，向上移动40个单位，即将原点定在左下角的（40,40）处
+        myGraphics.ScaleTransform(1, -1) '由于横纵坐标系的刻度间距不同，所以先将Y轴的负方向上向上
+        myGraphics.DrawLine(drawpen, -40, 0, PictureBox1.Size.Width - 50, 0) 'Draw X Axis
+        myGraphics.DrawLine(drawpen, 0, 0, 0, PictureBox1.Size.Height - 50) 'Draw Y Axis
+        myGraphics.ScaleTransform(1, -1) 'reverse Y Axis
         '------------------------------- 开始画X坐标---------------------------------------
         For tttt = 0 To 50   '50个Scale单位，从X轴零点向正方向每个单位要画一个刻度
             ' The 50 ticks span the same width as the data. A box 630 px wide gives 530 / 50 =
@@ -55,10 +55,10 @@ Partial Public Class Form1
             ' Tick marks and labels go below the axis, because the two flips above cancel and Y
             ' points down here. Labels sit 7 px under the axis line.
             If tttt Mod 5 = 0 Then
-                画谱方式_Chromatogram.DrawLine(drawpen, tttt * dBX, 0, tttt * dBX, 6) '每5个刻度加一个长刻度
-                画谱方式_Chromatogram.DrawString(Math.Round(tttt * (XXmax - XXmin) / 50 + XXmin, 3), drawfont, drawbrush, tttt * dBX - 7, 7)
+                myGraphics.DrawLine(drawpen, tttt * dBX, 0, tttt * dBX, 6) '每5个刻度加一个长刻度
+                myGraphics.DrawString(Math.Round(tttt * (XXmax - XXmin) / 50 + XXmin, 3), drawfont, drawbrush, tttt * dBX - 7, 7)
             Else
-                画谱方式_Chromatogram.DrawLine(drawpen, tttt * dBX, 0, tttt * dBX, 2) '其余画短刻度
+                myGraphics.DrawLine(drawpen, tttt * dBX, 0, tttt * dBX, 2) '其余画短刻度
             End If
         Next
         '------------------------------------------------------------------------------------
@@ -89,7 +89,7 @@ Partial Public Class Form1
         ' high, the line lands at (0.1 - 0) / (1 - 0) * 400 = 40 px above the X axis. It is drawn
         ' at -BY because Y points down at this point.
         BY = (Threshold / AYYmax * YYmax - YYmin) / (YYmax - YYmin) * (PictureBox1.Size.Height - 100)
-        画谱方式_Chromatogram.DrawLine(drawpen, -40, -BY, PictureBox1.Size.Width - 50, -BY)
+        myGraphics.DrawLine(drawpen, -40, -BY, PictureBox1.Size.Width - 50, -BY)
         drawpen.Color = Color.Black
         '-------------------------------开始画Y轴刻度---------------------------------------
         For tttt = 0 To 25
@@ -97,15 +97,15 @@ Partial Public Class Form1
             ' 400 / 25 = 16 px per tick. With YYmin 0 the labels read 0, 0.2, 0.4 and so on up to 1.
             dBY = (PictureBox1.Size.Height - 100) / 25
             If tttt Mod 5 = 0 Then
-                画谱方式_Chromatogram.DrawLine(drawpen, 0, -tttt * dBY, -4, -tttt * dBY) '画Y轴正半轴
-                画谱方式_Chromatogram.DrawString(Math.Round(tttt * (YYmax - YYmin) / 25 + YYmin, 3), drawfont, drawbrush, -40, -tttt * dBY - 8)
+                myGraphics.DrawLine(drawpen, 0, -tttt * dBY, -4, -tttt * dBY) '画Y轴正半轴
+                myGraphics.DrawString(Math.Round(tttt * (YYmax - YYmin) / 25 + YYmin, 3), drawfont, drawbrush, -40, -tttt * dBY - 8)
             Else
-                画谱方式_Chromatogram.DrawLine(drawpen, 0, -tttt * dBY, -2, -tttt * dBY)
+                myGraphics.DrawLine(drawpen, 0, -tttt * dBY, -2, -tttt * dBY)
             End If
         Next
         '----------------------------------------------------------------------------------------
         '------------------------------开始画谱图----------------------------------------------
-        画谱方式_Chromatogram.ScaleTransform(1, -1) ' make Y Axis Positive
+        myGraphics.ScaleTransform(1, -1) ' make Y Axis Positive
         ' The flip just above makes Y point up again, so the bars below use positive BY. The label
         ' section flips once more and therefore draws all text at -BY.
         drawpen.Color = Color.Black
@@ -124,7 +124,7 @@ Partial Public Class Form1
                 BY = (AAy(tttt) / AYYmax * YYmax - YYmin) / (YYmax - YYmin) * (PictureBox1.Size.Height - 100)
             Else : BY = 0
             End If
-            画谱方式_Chromatogram.DrawLine(drawpen, BX, 0, BX, BY)
+            myGraphics.DrawLine(drawpen, BX, 0, BX, BY)
         Next tttt
 
         '------------------Mark Peaks' positions on graph with vertical bars at ALLA(For all peaks more than the threhold)-------------
@@ -138,7 +138,7 @@ Partial Public Class Form1
             If ALLApeaky(tttt) >= Threshold And ALLApeakx(tttt) >= XXmin And ALLApeakx(tttt) <= XXmax Then
                 BX = (ALLApeakx(tttt) - XXmin) / (XXmax - XXmin) * (PictureBox1.Size.Width - 100)
                 BY = (ALLApeaky(tttt) / AYYmax * YYmax - YYmin) / (YYmax - YYmin) * (PictureBox1.Size.Height - 100)
-                画谱方式_Chromatogram.DrawLine(drawpen, BX, 0, BX, BY)
+                myGraphics.DrawLine(drawpen, BX, 0, BX, BY)
             End If
         Next tttt
         '-------------------------------------------------------------------
@@ -159,7 +159,7 @@ Partial Public Class Form1
                 ' Apeaky is indexed alongside Apeakx, so it must hold at least as many entries as
                 ' Apeakx.
                 BY = (Apeaky(tttt) / AYYmax * YYmax - YYmin) / (YYmax - YYmin) * (PictureBox1.Size.Height - 100)
-                画谱方式_Chromatogram.DrawLine(drawpen, BX, 0, BX, BY)
+                myGraphics.DrawLine(drawpen, BX, 0, BX, BY)
             End If
         Next tttt
         '--------------------------------Finally%bp is shared with %p , I want to add next code-------------------------------
@@ -209,7 +209,7 @@ Partial Public Class Form1
         ' branch draws any label.
         N = 0
 
-        画谱方式_Chromatogram.ScaleTransform(1, -1)
+        myGraphics.ScaleTransform(1, -1)
         '-----------------------------------------------------------------------------
         ' -- 1.Response--2.Time --3.Group --4.All:Response  Time Group
         If ToolStripButton15.Checked = False And ToolStripButton16.Checked = False And ToolStripButton17.Checked = False And ToolStripButton4.Checked = False Then
@@ -238,7 +238,7 @@ Partial Public Class Form1
                         ' Ssize is drawn 12 px lower than the spot where the retention time goes.
                         ' In modes that show both, the time sits on top and the size under it.
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
                         ' Reserving 40 px to the right of the label leaves room for its text. A
                         ' later peak inside that span is drawn only if it passes the height test.
@@ -260,7 +260,7 @@ Partial Public Class Form1
                     End If
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         j = BX + 40
                         N = CInt(-BY)
                     End If
@@ -278,9 +278,9 @@ Partial Public Class Form1
                     End If
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         j = BX + 40
                         N = CInt(-BY)
                     End If
@@ -406,7 +406,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -433,7 +433,7 @@ Partial Public Class Form1
                         ' inherit it.
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
@@ -516,7 +516,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -540,7 +540,7 @@ Partial Public Class Form1
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
                         ghgJ = Array.IndexOf(daAredx, SpositionX(tttt))
@@ -622,7 +622,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -644,9 +644,9 @@ Partial Public Class Form1
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
                         ghgJ = Array.IndexOf(daAredx, SpositionX(tttt))
@@ -729,7 +729,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -833,7 +833,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -854,7 +854,7 @@ Partial Public Class Form1
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
@@ -937,7 +937,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -958,7 +958,7 @@ Partial Public Class Form1
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
                         ghgJ = Array.IndexOf(daAredx, SpositionX(tttt))
@@ -1040,7 +1040,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -1061,9 +1061,9 @@ Partial Public Class Form1
                     If BX - j >= 0 Or BX - j < 0 And -BY - N < -33 Or BX - j < 0 And -BY - N > 100 Then
                         drawfont = New Font("times new roman", 12) '定义字体
                         drawbrush.Color = Color.Aqua
-                        画谱方式_Chromatogram.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
+                        myGraphics.DrawString(Ssize(tttt), drawfont, drawbrush, BX + 3, -BY + 12 + 0)
                         drawbrush.Color = Color.Black
-                        画谱方式_Chromatogram.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
+                        myGraphics.DrawString(Math.Round(SpositionX(tttt), 2), drawfont, drawbrush, BX + 3, -BY)
                         drawpen.Color = Color.Red
                         Array.Clear(drawAredx, 0, drawAredx.Length)
                         ghgJ = Array.IndexOf(daAredx, SpositionX(tttt))
@@ -1145,7 +1145,7 @@ Partial Public Class Form1
                                             drawfont = New Font("times new roman", 12)
                                         End If
                                     End If
-                                    画谱方式_Chromatogram.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
+                                    myGraphics.DrawString(Mid(daAMARK(ssss), 3), drawfont, drawbrush, BX - 3, -BY - 6 - leglegend)
                                 End If
                             Next ssss
                         End If
@@ -1156,7 +1156,7 @@ Partial Public Class Form1
             Next
         End If
 
-        画谱方式_Chromatogram.Dispose()
+        myGraphics.Dispose()
         drawpen.Dispose()
         drawbrush.Dispose()
         drawfont.Dispose()
