@@ -216,7 +216,7 @@ Partial Public Class Form1
         Dim dc2 As IntPtr = memoryGraphics.GetHdc()
         ' Copies only the client area into the bitmap; both device contexts must be released
         ' before the Graphics objects are used again.
-        BitBlt(dc2, 0, 0, ClientRectangle.Width, ClientRectangle.Height, dc1, 0, 0, 13369376)
+        BitBlt(dc2, 0, 0, ClientRectangle.Width, ClientRectangle.Height, dc1, 0, 0, CopyPixelOperation.SourceCopy)
         myGraphics.ReleaseHdc(dc1)
         memoryGraphics.ReleaseHdc(dc2)
         myGraphics.Dispose()
