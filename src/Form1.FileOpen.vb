@@ -52,7 +52,7 @@ Partial Public Class Form1
             KKcounter = 0
             Nbl = 0
             Npl = 0
-            Naera = 0
+            Narea = 0
             Nbaseline = 0
 
             ToolStripButton2.Checked = False

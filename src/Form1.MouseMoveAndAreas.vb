@@ -168,11 +168,11 @@ Partial Public Class Form1
                     ' Heights are summed once per sample, so multiplying by the sample interval
                     ' time (seconds) gives the area. Heights 1, 2 and 1 with time 0.5 give 2.
                     Area0 = Area0 * time
-                    Area(Naera) = Math.Round(Area0, 2)
+                    Area(Narea) = Math.Round(Area0, 2)
                     ' The label sits at the last sample of the run, at the signal height there.
-                    PosAreaX(Naera) = (k - 1) * time / 60
-                    PosAreaY(Naera) = YH(k - 1)
-                    Naera = Naera + 1
+                    PosAreaX(Narea) = (k - 1) * time / 60
+                    PosAreaY(Narea) = YH(k - 1)
+                    Narea = Narea + 1
                     kkk = kkk + 1
                     Area0 = 0
                     TXver = 0
@@ -216,10 +216,10 @@ Partial Public Class Form1
                 If k > Math.Floor(TXver2) Then Exit For
                 If kk >= 1 Then
                     Area0 = Area0 * time
-                    Area(Naera) = Math.Round(Area0, 2)
-                    PosAreaX(Naera) = (k - 1) * time / 60
-                    PosAreaY(Naera) = YH(k - 1)
-                    Naera = Naera + 1
+                    Area(Narea) = Math.Round(Area0, 2)
+                    PosAreaX(Narea) = (k - 1) * time / 60
+                    PosAreaY(Narea) = YH(k - 1)
+                    Narea = Narea + 1
                     kkk = kkk + 1
                     Area0 = 0
                     TXver = 0
@@ -297,13 +297,13 @@ Partial Public Class Form1
                         End If
 
                         Area0 = Area0 * time
-                        Area(Naera) = Math.Round(Area0, 2)
+                        Area(Narea) = Math.Round(Area0, 2)
                         ' The label is placed one third of the way from the left drop line, at the
                         ' mean baseline height of the two ends.
                         Area2 = (((TXver1 * time / 60 * BL((k - 1) * 4 + 3) - (BL((k - 1) * 4) * BL((k - 1) * 4 + 3)) + (BL((k - 1) * 4 + 2) * BL((k - 1) * 4 + 1)) - (TXver1 * time / 60 * BL((k - 1) * 4 + 1))) / (BL((k - 1) * 4 + 2) - BL((k - 1) * 4))) + ((TXver2 * time / 60 * BL((k - 1) * 4 + 3) - (BL((k - 1) * 4) * BL((k - 1) * 4 + 3)) + (BL((k - 1) * 4 + 2) * BL((k - 1) * 4 + 1)) - (TXver2 * time / 60 * BL((k - 1) * 4 + 1))) / (BL((k - 1) * 4 + 2) - BL((k - 1) * 4)))) / 2
-                        PosAreaY(Naera) = Area2
-                        PosAreaX(Naera) = (TXver1 + (TXver2 - TXver1) / 3) * time / 60
-                        Naera = Naera + 1
+                        PosAreaY(Narea) = Area2
+                        PosAreaX(Narea) = (TXver1 + (TXver2 - TXver1) / 3) * time / 60
+                        Narea = Narea + 1
                         kkk = kkk + 1
 
                     End If
@@ -319,10 +319,10 @@ Partial Public Class Form1
                     Area0 = Area0 + YH(k)
                 Next k
                 Area0 = Area0 * time
-                Area(Naera) = Math.Round(Area0, 2)
-                PosAreaX(Naera) = (TXver1 + (TXver2 - TXver1) / 3) * time / 60
-                PosAreaY(Naera) = 0
-                Naera = Naera + 1
+                Area(Narea) = Math.Round(Area0, 2)
+                PosAreaX(Narea) = (TXver1 + (TXver2 - TXver1) / 3) * time / 60
+                PosAreaY(Narea) = 0
+                Narea = Narea + 1
                 kkk = kkk + 1
                 Area0 = 0
             End If

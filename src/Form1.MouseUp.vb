@@ -212,7 +212,7 @@ Partial Public Class Form1
                             ' being removed. The label loops below stop at the new count, so that
                             ' entry's Area values need no clearing.
                             Nbaseline = Nbaseline - 1
-                            Naera = Naera - areaCal(Nbaseline)
+                            Narea = Narea - areaCal(Nbaseline)
 
                             If Npl > 0 Then
                                 PL(Npl - 1) = 0

@@ -68,7 +68,7 @@ Partial Public Class Form1
             KKcounter = 0
             Nbl = 0
             Npl = 0
-            Naera = 0
+            Narea = 0
             Nbaseline = 0
             G.DrawLine(Pn, 0, 0, Me.Size.Width, 0)          'X軸
             G.DrawLine(Pn, 0, -60, 0, PictureBox1.Height)       'Y軸 +-

@@ -54,7 +54,7 @@ Partial Public Class Form1
     Private Area(100) As String    ' Area(n)
     Private PosAreaX(100), PosAreaY(100) As Single
     Private areaCal(1000) As Integer
-    Private Naera As Integer   ' n of area
+    Private Narea As Integer   ' n of area
     Private Xlong As Single
     Private sift As Integer
     Private BL(500000), PL(500000) As Single

@@ -183,11 +183,11 @@ Module Tests
         Press(window.ToolStripButton8)
         Drag(MouseButtons.Left, X(0.5), Y(1), X(9.5), Y(1))
         Dim area As String() = Field("Area")
-        Check(Field("Nbaseline") = 1 And Field("Naera") = 2, "one baseline, two areas")
+        Check(Field("Nbaseline") = 1 And Field("Narea") = 2, "one baseline, two areas")
         Check(Math.Abs(area(0) / ExpectedArea(0, 420, 1) - 1) < 0.02 And Math.Abs(area(1) / ExpectedArea(421, 1199, 1) - 1) < 0.02, area(0) & " " & area(1))
         Mouse("Down", MouseButtons.Right, 0, 0)
         Mouse("Up", MouseButtons.Right, 0, 0)
-        Check(Field("Nbaseline") = 0 And Field("Nbl") = 0 And Field("Naera") = 0, "right click removed it")
+        Check(Field("Nbaseline") = 0 And Field("Nbl") = 0 And Field("Narea") = 0, "right click removed it")
         ' A baseline that starts under the first peak: the rest of that peak is its area.
         Mouse("Down", MouseButtons.Left, X(1.9), Y(1))
         Dim shown As Image = window.PictureBox1.Image
@@ -195,7 +195,7 @@ Module Tests
         Check(Not window.PictureBox1.Image Is shown AndAlso IsDisposed(shown), "the image a move replaces is released")
         Mouse("Up", MouseButtons.Left, X(2.5), Y(1))
         Dim first As Integer = Math.Ceiling(Field("BL")(0) * 120)
-        Check(Field("Naera") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(first, 274, 1) - 1) < 0.02, "started above the baseline: " & Field("Naera"))
+        Check(Field("Narea") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(first, 274, 1) - 1) < 0.02, "started above the baseline: " & Field("Narea"))
         Press(window.ToolStripButton8)
     End Sub
 
@@ -206,21 +206,21 @@ Module Tests
         Drag(MouseButtons.Left, X(0.5), Y(1), X(9.5), Y(1))
         Drag(MouseButtons.Left, X(1.5), Y(110), X(1.5), Y(0))
         Drag(MouseButtons.Left, X(2), Y(110), X(2), Y(0))
-        Check(Field("Naera") = 3 And Math.Abs(Field("Area")(2) / ExpectedArea(180, 240, 1) - 1) < 0.05, "left half of the first peak " & Field("Naera") & " " & Field("Area")(2) & " " & ExpectedArea(180, 240, 1))
+        Check(Field("Narea") = 3 And Math.Abs(Field("Area")(2) / ExpectedArea(180, 240, 1) - 1) < 0.05, "left half of the first peak " & Field("Narea") & " " & Field("Area")(2) & " " & ExpectedArea(180, 240, 1))
         Dim warning As Process = Answer("^OK$")
         Drag(MouseButtons.Left, X(1.8), Y(110), X(1.8), Y(0))
         Done(warning)
         warning = Answer("^OK$")
         Drag(MouseButtons.Left, X(2.05), Y(50), X(2.05), Y(0))
         Done(warning)
-        Check(Field("Npl") = 12 And Field("Naera") = 3, "neither refused line was added")
+        Check(Field("Npl") = 12 And Field("Narea") = 3, "neither refused line was added")
         ' Without a baseline the signal itself is summed, times the pitch.
         Open(AscFile(2))
         Press(window.ToolStripButton8)
         Drag(MouseButtons.Left, X(1.5), Y(110), X(1.5), Y(0))
         Drag(MouseButtons.Left, X(2), Y(110), X(2), Y(0))
         Dim PL As Single() = Field("PL")
-        Check(Field("Naera") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(Math.Ceiling(PL(0) * 120), Math.Floor(PL(4) * 120), 0) - 1) < 0.01, "no baseline: " & Field("Area")(0))
+        Check(Field("Narea") = 1 AndAlso Math.Abs(Field("Area")(0) / ExpectedArea(Math.Ceiling(PL(0) * 120), Math.Floor(PL(4) * 120), 0) - 1) < 0.01, "no baseline: " & Field("Area")(0))
         ' Over two baselines each label holds only its own area.
         Open(AscFile(2))
         Press(window.ToolStripButton8)
@@ -228,7 +228,7 @@ Module Tests
         Drag(MouseButtons.Left, X(0.5), Y(2), X(9.5), Y(2))
         Drag(MouseButtons.Left, X(1.5), Y(110), X(1.5), Y(0))
         Drag(MouseButtons.Left, X(2), Y(110), X(2), Y(0))
-        Check(Field("Naera") = 6 AndAlso Math.Abs(Field("Area")(5) / ExpectedArea(180, 240, 2) - 1) < 0.05, "second baseline: " & Field("Area")(5) & " " & ExpectedArea(180, 240, 2))
+        Check(Field("Narea") = 6 AndAlso Math.Abs(Field("Area")(5) / ExpectedArea(180, 240, 2) - 1) < 0.05, "second baseline: " & Field("Area")(5) & " " & ExpectedArea(180, 240, 2))
         Press(window.ToolStripButton8)
     End Sub
 
@@ -241,7 +241,7 @@ Module Tests
         Drag(MouseButtons.Left, X(1), Y(90), X(3), Y(10))
         Press(window.ToolStripButton2)
         Press(window.ToolStripButton18)
-        Check(Field("XX") = 0 And Field("Xmax") = 10 And Field("Nbl") = 0 And Field("Naera") = 0 And Field("Area")(0) = "0", "whole run, no baselines or areas")
+        Check(Field("XX") = 0 And Field("Xmax") = 10 And Field("Nbl") = 0 And Field("Narea") = 0 And Field("Area")(0) = "0", "whole run, no baselines or areas")
     End Sub
 
     Public Sub SpectrumOpenAndZoom()
